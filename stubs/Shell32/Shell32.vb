@@ -42,13 +42,6 @@ Public Class Folder
         Return Path.Combine(infoDir, name & ".trashinfo")
     End Function
 
-    Private Shared Function ReadInfo(ByVal infoFile As String, ByVal key As String) As String
-        For Each line As String In File.ReadAllLines(infoFile)
-            If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)
-        Next
-        Return ""
-    End Function
-
     ''' <summary>The bin's items: each entry of files/ that has its info file, by name.</summary>
     Public Function Items() As FolderItems
         Dim list As New ArrayList
@@ -71,15 +64,14 @@ Public Class Folder
 
     ''' <summary>0 the original name, 1 the original folder, 2 the deletion date.</summary>
     Public Function GetDetailsOf(ByVal vItem As Object, ByVal iColumn As Integer) As String
-        Dim infoFile As String = CType(vItem, FolderItem).InfoFile
-        Dim origPath As String = Uri.UnescapeDataString(ReadInfo(infoFile, "Path"))
+        Dim item As FolderItem = CType(vItem, FolderItem)
         Select Case iColumn
             Case 0
-                Return Path.GetFileName(origPath)
+                Return item.Name
             Case 1
-                Return Path.GetDirectoryName(origPath)
+                Return Path.GetDirectoryName(Uri.UnescapeDataString(item.ReadInfo("Path")))
             Case 2
-                Return DateTime.ParseExact(ReadInfo(infoFile, "DeletionDate"), "yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) _
+                Return DateTime.ParseExact(item.ReadInfo("DeletionDate"), "yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture) _
                     .ToString("yyyy/MM/dd HH:mm:ss", CultureInfo.InvariantCulture)
         End Select
         Return ""
@@ -93,12 +85,12 @@ Public Class Folder
         Dim item As FolderItem = TryCast(vItem, FolderItem)
         If item Is Nothing Then item = New FolderItem(Path.GetFullPath(CStr(vItem)), Nothing)
         Dim name As String = item.Name
-        If item.InfoFile IsNot Nothing Then name = Path.GetFileName(Uri.UnescapeDataString(ReadInfo(item.InfoFile, "Path")))
         Directory.CreateDirectory(filesDir)
         If IsBin Then
             ' The info file is created first, so a name already taken in the bin is never reused.
             Directory.CreateDirectory(infoDir)
             Dim stem As String = Path.GetFileNameWithoutExtension(name)
+            Dim ext As String = Path.GetExtension(name)
             Dim n As Integer = 1
             Dim info As FileStream = Nothing
             Do
@@ -106,7 +98,7 @@ Public Class Folder
                     info = New FileStream(InfoPath(name), FileMode.CreateNew)
                 Catch ex As IOException When File.Exists(InfoPath(name))
                     n += 1
-                    name = stem & "." & n & Path.GetExtension(item.Name)
+                    name = stem & "." & n & ext
                 End Try
             Loop While info Is Nothing
             Dim encoded As New List(Of String)
@@ -161,9 +153,18 @@ Public Class FolderItem
         End Get
     End Property
 
+    ''' <summary>A bin item's original name, as the shell shows it; else the file's name.</summary>
     Public ReadOnly Property Name As String
         Get
-            Return IO.Path.GetFileName(fullPath)
+            If InfoFile Is Nothing Then Return IO.Path.GetFileName(fullPath)
+            Return IO.Path.GetFileName(Uri.UnescapeDataString(ReadInfo("Path")))
         End Get
     End Property
+
+    Friend Function ReadInfo(ByVal key As String) As String
+        For Each line As String In File.ReadAllLines(InfoFile)
+            If line.StartsWith(key & "=") Then Return line.Substring(key.Length + 1)
+        Next
+        Return ""
+    End Function
 End Class
