@@ -17,8 +17,8 @@ Public Class clsMain
 
     Public Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
 
-    Public Declare Function CreateFile Lib "kernel32" Alias "CreateFileA" _
-            (ByVal lpFileName As String, _
+    Public Declare Unicode Function CreateFile Lib "kernel32" Alias "CreateFileW" _
+            (<MarshalAs(UnmanagedType.LPWStr)> ByVal lpFileName As String, _
             ByVal dwDesiredAccess As Integer, _
             ByVal dwShareMode As Integer, _
             ByVal lpSecurityAttributes As Integer, _
@@ -348,7 +348,7 @@ Public Class clsMain
     End Sub
 
     ''' <summary>
-    ''' Returns the raw CreateFileA handle, or -1 on failure. Write-through sends writes to disk
+    ''' Returns the raw CreateFileW handle, or -1 on failure. Write-through sends writes to disk
     ''' instead of leaving them in the cache.
     ''' </summary>
     Public Shared Function OpenFile(ByVal sFileName As String, ByVal iMode As ACC_Mode) As Integer
