@@ -179,8 +179,8 @@ Public Class frmMain
     Private Sub stsManTask_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles stsManTask.Click
         Try
             Application.DoEvents()
-            ' The relative path is resolved from the current working directory.
-            Process.Start("Man\task.html")
+            ' The page sits in Man\ under the program folder, whatever the working directory.
+            Process.Start(System.AppDomain.CurrentDomain.BaseDirectory & "Man\task.html")
         Catch ex As Exception
         End Try
     End Sub
