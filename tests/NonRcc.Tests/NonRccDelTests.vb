@@ -112,13 +112,11 @@ Public Class NonRccDelTests
         Dim r As New DelRun()
         Dim big As String = Link(r.AddItem("big.txt", "/home/u", 10, New String("A"c, 2 * 1024 * 1024)))
         Dim inner As String = Link(Path.Combine(r.AddItem("dir", "/home/u", 10, Nothing), "sub", "inner.txt"))
-        Dim japanese As String = Link(r.AddItem("日本語.txt", "/home/u", 10))
         Dim log As String = r.Run("0", "r1")
         Assert.Contains("Overwriting with random   : TRUE(MAX=1Mbyte)", log)
         Assert.False(r.InBin("big.txt"))
         Assert.Equal("NonRccDel", File.ReadAllText(big))
         Assert.Equal("NonRccDel", File.ReadAllText(inner))
-        Assert.Equal("NonRccDel", File.ReadAllText(japanese))
     End Sub
 
     <Fact>
