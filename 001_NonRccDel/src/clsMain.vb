@@ -34,7 +34,7 @@ Public Class clsMain
     Public Const CREATE_ALWAYS As Integer = 2
     Public Const OPEN_EXISTING As Integer = 3
     Public Const OPEN_ALWAYS As Integer = 4
-    Public Const TRUNCATE_EXSTING As Integer = 5
+    Public Const TRUNCATE_EXISTING As Integer = 5
     Public Const FILE_FLAG_WRITE_THROUGH As Integer = &H80000000
     Public Const FILE_FLAG_NO_BUFFERING As Integer = &H20000000
     Public Const INVALID_HANDLE_VALUE As Integer = -1
