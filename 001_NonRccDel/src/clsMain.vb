@@ -46,9 +46,9 @@ Public Class clsMain
     Public Shared Sub Main()
 
         ' Frame 0 is Main itself; its names label the log lines.
-        Dim caller As New System.Diagnostics.StackTrace(False)
-        Dim ClassName As String = caller.GetFrame(0).GetMethod.ReflectedType.FullName
-        Dim MethodName As String = caller.GetFrame(0).GetMethod.Name
+        Dim stackTrace As New System.Diagnostics.StackTrace(False)
+        Dim ClassName As String = stackTrace.GetFrame(0).GetMethod.ReflectedType.FullName
+        Dim MethodName As String = stackTrace.GetFrame(0).GetMethod.Name
 
         Try
 
@@ -106,7 +106,7 @@ Public Class clsMain
                 Dim OvwrDbgOne As String = OvwrDbg
                 Dim OvwrMaxOne As Double = OvwrMax
 
-                Dim Extnd As Boolean = False
+                Dim ExtMatched As Boolean = False
                 Dim ExtI As Integer
                 ' An extension rule beats any folder rule, and the first match wins. GetExtension
                 ' keeps the dot, so entries need it, e.g. ".tmp".
@@ -114,12 +114,12 @@ Public Class clsMain
                     If Path.GetExtension(RdbFiles(1, i)).ToLower = clsEnv.Fields.DaysByExt1(ExtI).ToLower Then
 
                         DaysOne = clsEnv.Fields.DaysByExt2(ExtI)
-                        Extnd = True
+                        ExtMatched = True
 
                         Exit For
                     End If
                 Next ExtI
-                If Extnd = False Then
+                If ExtMatched = False Then
                     Dim FolI As Integer
                     For FolI = 0 To UBound(clsEnv.Fields.DaysByFol1)
                         ' Folder rules are case-insensitive prefixes, so "C:\Temp" also matches
@@ -132,11 +132,11 @@ Public Class clsMain
                     Next FolI
                 End If
 
-                Dim DateLm As Date
-                DateLm = CDate(RdbFiles(2, i))
+                Dim DateDeleted As Date
+                DateDeleted = CDate(RdbFiles(2, i))
                 ' With DaysOne 180, an item dated 200 days ago is removed and one dated 100 days
                 ' ago is kept. Row 2 must parse with CDate.
-                If DateLm.AddDays(DaysOne) < Now Then
+                If DateDeleted.AddDays(DaysOne) < Now Then
                     Try
                         If File.Exists(RdbFiles(0, i)) Then
                             ' Clearing read-only first lets both the overwrite and File.Delete
@@ -183,9 +183,9 @@ Public Class clsMain
                         End Try
                     End If
                     If File.Exists(ChangeTargetFile) Then
-                        Dim cs As New Shell32.ShellClass
+                        Dim shl As New Shell32.ShellClass
                         ' Shell special folder 10 is the recycle bin.
-                        Dim cx As Shell32.Folder = cs.NameSpace(10)
+                        Dim RdbFolder As Shell32.Folder = shl.NameSpace(10)
                         ' Sending a file into the bin and moving it back out makes the shell see
                         ' the bin go from one item to empty.
                         My.Computer.FileSystem.DeleteFile(ChangeTargetFile, UIOption.OnlyErrorDialogs, RecycleOption.SendToRecycleBin)
@@ -196,22 +196,22 @@ Public Class clsMain
                             Application.DoEvents()
                             Threading.Thread.Sleep(100)
                             Application.DoEvents()
-                            If cx.Items.Item(0) IsNot Nothing Then
-                                If Path.GetFileNameWithoutExtension(cx.Items.Item(0).Name) = Path.GetFileNameWithoutExtension(ChangeTargetFile) Then
-                                    Dim cd As Shell32.Folder = cs.NameSpace(System.AppDomain.CurrentDomain.BaseDirectory)
+                            If RdbFolder.Items.Item(0) IsNot Nothing Then
+                                If Path.GetFileNameWithoutExtension(RdbFolder.Items.Item(0).Name) = Path.GetFileNameWithoutExtension(ChangeTargetFile) Then
+                                    Dim BaseFolder As Shell32.Folder = shl.NameSpace(System.AppDomain.CurrentDomain.BaseDirectory)
                                     Dim DeleteFile As String = ChangeTargetFile
                                     ' The moved file may land under the bin item's file name
                                     ' instead of dummy.txt, so both names are deleted.
-                                    Dim RdbChangTo As String = System.AppDomain.CurrentDomain.BaseDirectory & Path.GetFileName(cx.Items.Item(0).Path)
-                                    cd.MoveHere(cx.Items.Item(0))
+                                    Dim MovedFile As String = System.AppDomain.CurrentDomain.BaseDirectory & Path.GetFileName(RdbFolder.Items.Item(0).Path)
+                                    BaseFolder.MoveHere(RdbFolder.Items.Item(0))
                                     Application.DoEvents()
                                     Threading.Thread.Sleep(100)
                                     Application.DoEvents()
                                     If File.Exists(DeleteFile) Then
                                         File.Delete(DeleteFile)
                                     End If
-                                    If File.Exists(RdbChangTo) Then
-                                        File.Delete(RdbChangTo)
+                                    If File.Exists(MovedFile) Then
+                                        File.Delete(MovedFile)
                                     End If
                                     Exit Do
                                 End If
@@ -288,7 +288,7 @@ Public Class clsMain
 
         Dim lRet As Object = -1, BufBytes() As Byte
         Dim bw As BinaryWriter = Nothing
-        Dim CaId As Integer
+        Dim BufIdx As Integer
 
         Try
 
@@ -318,9 +318,9 @@ Public Class clsMain
                     lLen = BufBytes.Length
                 End If
 
-                For CaId = 0 To lLen - 1
-                    BufBytes(CaId) = CByte(R.Next(256))
-                Next CaId
+                For BufIdx = 0 To lLen - 1
+                    BufBytes(BufIdx) = CByte(R.Next(256))
+                Next BufIdx
 
                 WriteBytes(CInt(lRet), BufBytes, lLen)
 
