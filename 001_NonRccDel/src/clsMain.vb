@@ -103,8 +103,6 @@ Public Class clsMain
             Dim i As Integer
             For i = 0 To UBound(RdbFiles, 2)
                 Dim DaysOne As Double = DaysDel
-                Dim OvwrDbgOne As String = OvwrDbg
-                Dim OvwrMaxOne As Double = OvwrMax
 
                 Dim ExtMatched As Boolean = False
                 Dim ExtI As Integer
@@ -142,14 +140,14 @@ Public Class clsMain
                             ' Clearing read-only first lets both the overwrite and File.Delete
                             ' open the file.
                             File.SetAttributes(RdbFiles(0, i), FileAttributes.Normal)
-                            If OvwrMaxOne > 0 Then
-                                WriteRandom(RdbFiles(0, i), CInt(1024 * 1024 * OvwrMaxOne), OvwrDbg)
+                            If OvwrMax > 0 Then
+                                WriteRandom(RdbFiles(0, i), CInt(1024 * 1024 * OvwrMax), OvwrDbg)
                             End If
                             File.Delete(RdbFiles(0, i))
                         ElseIf Directory.Exists(RdbFiles(0, i)) Then
                             ' The size is passed in bytes, and 0 skips overwriting; r1.5 gives
                             ' 1,572,864.
-                            DeleteDirectory(RdbFiles(0, i), CInt(1024 * 1024 * OvwrMaxOne), OvwrDbg)
+                            DeleteDirectory(RdbFiles(0, i), CInt(1024 * 1024 * OvwrMax), OvwrDbg)
                         End If
                         ' An item is counted even when its path no longer exists as a file or
                         ' folder.
@@ -199,7 +197,6 @@ Public Class clsMain
                             If RdbFolder.Items.Item(0) IsNot Nothing Then
                                 If Path.GetFileNameWithoutExtension(RdbFolder.Items.Item(0).Name) = Path.GetFileNameWithoutExtension(ChangeTargetFile) Then
                                     Dim BaseFolder As Shell32.Folder = shl.NameSpace(System.AppDomain.CurrentDomain.BaseDirectory)
-                                    Dim DeleteFile As String = ChangeTargetFile
                                     ' The moved file may land under the bin item's file name
                                     ' instead of dummy.txt, so both names are deleted.
                                     Dim MovedFile As String = System.AppDomain.CurrentDomain.BaseDirectory & Path.GetFileName(RdbFolder.Items.Item(0).Path)
@@ -207,8 +204,8 @@ Public Class clsMain
                                     Application.DoEvents()
                                     Threading.Thread.Sleep(100)
                                     Application.DoEvents()
-                                    If File.Exists(DeleteFile) Then
-                                        File.Delete(DeleteFile)
+                                    If File.Exists(ChangeTargetFile) Then
+                                        File.Delete(ChangeTargetFile)
                                     End If
                                     If File.Exists(MovedFile) Then
                                         File.Delete(MovedFile)
@@ -286,8 +283,7 @@ Public Class clsMain
 
         If max <= 0 Then Exit Sub
 
-        Dim lRet As Object = -1, BufBytes() As Byte
-        Dim bw As BinaryWriter = Nothing
+        Dim hFile As Integer = INVALID_HANDLE_VALUE, BufBytes() As Byte
         Dim BufIdx As Integer
 
         Try
@@ -308,7 +304,7 @@ Public Class clsMain
             ReDim BufBytes(1024 * 1024 - 1)
 
             'ファイル開く(上書き)
-            lRet = OpenFile(fpath, ACC_Mode.ACC_READWRITE)
+            hFile = OpenFile(fpath, ACC_Mode.ACC_READWRITE)
 
             '複数回書き込み
             Do While (lSize > 0)
@@ -322,27 +318,27 @@ Public Class clsMain
                     BufBytes(BufIdx) = CByte(R.Next(256))
                 Next BufIdx
 
-                WriteBytes(CInt(lRet), BufBytes, lLen)
+                WriteBytes(hFile, BufBytes, lLen)
 
                 lSize = lSize - lLen
 
             Loop
 
-            CloseFile(lRet)
+            CloseFile(hFile)
 
             ' Unless dbg is "*", the file is then truncated by CREATE_ALWAYS and left holding only
             ' the Shift-JIS bytes of "NonRccDel".
             If dbg <> "*" Then
-                lRet = OpenFile(fpath, ACC_Mode.ACC_WRITE)
+                hFile = OpenFile(fpath, ACC_Mode.ACC_WRITE)
                 BufBytes = System.Text.Encoding.GetEncoding("SHIFT-JIS").GetBytes("NonRccDel")
-                WriteBytes(CInt(lRet), BufBytes, BufBytes.Length)
-                CloseFile(lRet)
+                WriteBytes(hFile, BufBytes, BufBytes.Length)
+                CloseFile(hFile)
             End If
 
         Catch ex As Exception
         Finally
             ' CloseFile resets the handle to -1, so this does nothing after a normal close.
-            CloseFile(lRet)
+            CloseFile(hFile)
         End Try
 
     End Sub
@@ -356,7 +352,6 @@ Public Class clsMain
         Dim pdwDesired As Integer
         Dim pdwShare As Integer
         Dim pdwDisposition As Integer
-        Dim rc As Integer
 
         ' ACC_WRITE truncates an existing file, ACC_READWRITE opens or creates one without
         ' truncating, and any other value opens read-only.
@@ -378,10 +373,8 @@ Public Class clsMain
             pdwDisposition = OPEN_EXISTING
         End If
 
-        rc = clsMain.CreateFile(sFileName, pdwDesired, pdwShare, _
+        Return CreateFile(sFileName, pdwDesired, pdwShare, _
                      0, pdwDisposition, FILE_FLAG_WRITE_THROUGH, 0)
-
-        Return rc
 
     End Function
 
