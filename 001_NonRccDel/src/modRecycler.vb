@@ -6,11 +6,7 @@ Module modRecycler
     Public Function GetRecyclerList() As String(,)
         ' Items are columns because ReDim Preserve can only grow the last dimension.
         Dim ret(2, -1) As String
-        Dim strm As System.IO.Stream = Nothing
-        Dim rdr As System.IO.BinaryReader = Nothing
         Try
-            Dim lastName As String = ""
-            Dim rawName As Byte() = {}
             Dim shl As New Shell32.ShellClass     'シェル
 
             Dim r As Shell32.Folder = shl.NameSpace(10)   'ごみ箱
@@ -51,13 +47,6 @@ Module modRecycler
             Next
         Catch ex As Exception
             Throw ex    'エラーが起きた場合、このモジュールを呼び出す元のプロシージャに処理を返す
-        Finally
-            If rdr IsNot Nothing Then
-                rdr.Close()
-            End If
-            If strm IsNot Nothing Then
-                strm.Close()
-            End If
         End Try
         Return ret
     End Function
