@@ -34,7 +34,7 @@ Partial Class frmMain
         Me.stsManTask = New System.Windows.Forms.ToolStripMenuItem
         Me.txtDefDays = New System.Windows.Forms.TextBox
         Me.Label3 = New System.Windows.Forms.Label
-        Me.chkRandomMax = New System.Windows.Forms.ComboBox
+        Me.cmbRandomMax = New System.Windows.Forms.ComboBox
         Me.Label4 = New System.Windows.Forms.Label
         Me.Label5 = New System.Windows.Forms.Label
         Me.Label6 = New System.Windows.Forms.Label
@@ -175,15 +175,15 @@ Partial Class frmMain
         Me.Label3.TabIndex = 12
         Me.Label3.Text = "デフォルトの削除対象経過日数  (DEFAULT DAYS)"
         '
-        'chkRandomMax
+        'cmbRandomMax
         '
-        Me.chkRandomMax.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
-        Me.chkRandomMax.FormattingEnabled = True
-        Me.chkRandomMax.Items.AddRange(New Object() {"0", "0.1", "0.3", "0.5", "0.7", "1.0", "3.0", "5.0", "7.0", "10.0", "30.0", "50.0", "70.0", "100.0"})
-        Me.chkRandomMax.Location = New System.Drawing.Point(301, 33)
-        Me.chkRandomMax.Name = "chkRandomMax"
-        Me.chkRandomMax.Size = New System.Drawing.Size(66, 20)
-        Me.chkRandomMax.TabIndex = 1
+        Me.cmbRandomMax.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbRandomMax.FormattingEnabled = True
+        Me.cmbRandomMax.Items.AddRange(New Object() {"0", "0.1", "0.3", "0.5", "0.7", "1.0", "3.0", "5.0", "7.0", "10.0", "30.0", "50.0", "70.0", "100.0"})
+        Me.cmbRandomMax.Location = New System.Drawing.Point(301, 33)
+        Me.cmbRandomMax.Name = "cmbRandomMax"
+        Me.cmbRandomMax.Size = New System.Drawing.Size(66, 20)
+        Me.cmbRandomMax.TabIndex = 1
         '
         'Label4
         '
@@ -270,7 +270,7 @@ Partial Class frmMain
         Me.Controls.Add(Me.Label6)
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.Label4)
-        Me.Controls.Add(Me.chkRandomMax)
+        Me.Controls.Add(Me.cmbRandomMax)
         Me.Controls.Add(Me.Label3)
         Me.Controls.Add(Me.txtDefDays)
         Me.Controls.Add(Me.StatusStrip1)
@@ -314,7 +314,7 @@ Partial Class frmMain
     Friend WithEvents clmFolDays As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents clmExt As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents clmExtDays As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents chkRandomMax As System.Windows.Forms.ComboBox
+    Friend WithEvents cmbRandomMax As System.Windows.Forms.ComboBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents Label6 As System.Windows.Forms.Label

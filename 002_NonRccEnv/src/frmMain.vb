@@ -45,7 +45,7 @@ Public Class frmMain
         Try
             ' Val reads the leading number, and empty text gives 0.
             clsEnv.Fields.DaysDefault = Val(txtDefDays.Text)
-            clsEnv.Fields.RmaxDefault = Val(chkRandomMax.Text)
+            clsEnv.Fields.RmaxDefault = Val(cmbRandomMax.Text)
 
             '***拡張子ごとの削除経過日数
             ReDim clsEnv.Fields.DaysByExt1(-1)
@@ -117,8 +117,8 @@ Public Class frmMain
         txtDefDays.Text = "" & clsEnv.Fields.DaysDefault
         ' The "0.0" format turns 5 into "5.0" so it matches a list item. If nothing is selected
         ' afterwards, as when 0 becomes "0.0" on first load, the next line falls back to item 0.
-        chkRandomMax.Text = "" & clsEnv.Fields.RmaxDefault.ToString("0.0")
-        If chkRandomMax.SelectedIndex < 0 Then chkRandomMax.SelectedIndex = 0
+        cmbRandomMax.Text = "" & clsEnv.Fields.RmaxDefault.ToString("0.0")
+        If cmbRandomMax.SelectedIndex < 0 Then cmbRandomMax.SelectedIndex = 0
 
         dgvExt.Rows.Clear()
         If UBound(clsEnv.Fields.DaysByExt1) >= 0 Then

@@ -71,7 +71,7 @@ Public Class FrmMainTests
             "<DaysByExt1><string>.tmp</string></DaysByExt1><DaysByExt2><double>7</double></DaysByExt2>" & _
             "<DaysByFol1><string>/home/u/cache</string></DaysByFol1><DaysByFol2><double>2.5</double></DaysByFol2>"))
         Assert.Equal("30", Find(Of TextBox)(form, "txtDefDays").Text)
-        Assert.Equal("5.0", Find(Of ComboBox)(form, "chkRandomMax").Text)
+        Assert.Equal("5.0", Find(Of ComboBox)(form, "cmbRandomMax").Text)
         Dim ext As DataGridView = Find(Of DataGridView)(form, "dgvExt")
         Dim fol As DataGridView = Find(Of DataGridView)(form, "dgvFol")
         Assert.Equal({".tmp", "7"}, {ext.Rows(0).Cells(0).Value, ext.Rows(0).Cells(1).Value})
@@ -100,7 +100,7 @@ Public Class FrmMainTests
     Private Shared Sub SetStoresWhatWasTypedAndNonRccDelUsesItBody()
         Dim form As frmMain = Open(Nothing)
         Find(Of TextBox)(form, "txtDefDays").Text = "45"
-        Find(Of ComboBox)(form, "chkRandomMax").SelectedItem = "1.0"
+        Find(Of ComboBox)(form, "cmbRandomMax").SelectedItem = "1.0"
         Dim ext As DataGridView = Find(Of DataGridView)(form, "dgvExt")
         ext.Rows.Add("tmp", "7")
         ext.Rows.Add("log", "")
