@@ -1,7 +1,7 @@
 Public Class frmMain
     Private Const ProgTitle As String = "NonRccDel"
 
-#Region "Standerd"
+#Region "Standard"
     Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim traceCla As String
         Dim methodNm As String
@@ -117,7 +117,7 @@ Public Class frmMain
         txtDefDays.Text = "" & clsEnv.Fields.DaysDefault
         ' The "0.0" format turns 5 into "5.0" so it matches a list item. If nothing is selected
         ' afterwards, as when 0 becomes "0.0" on first load, the next line falls back to item 0.
-        cmbRandomMax.Text = "" & clsEnv.Fields.RmaxDefault.ToString("0.0")
+        cmbRandomMax.Text = clsEnv.Fields.RmaxDefault.ToString("0.0")
         If cmbRandomMax.SelectedIndex < 0 Then cmbRandomMax.SelectedIndex = 0
 
         dgvExt.Rows.Clear()
@@ -161,9 +161,9 @@ Public Class frmMain
             ' Pending window messages are processed first, so the menu is gone before the dialog
             ' or launch.
             Application.DoEvents()
-            Dim API As Diagnostics.FileVersionInfo
-            API = Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
-            MessageBox.Show("NonRccDel Ver." & API.FileVersion & vbCrLf & vbCrLf & "Copyright (C) 2010 RalroLin All Rights Reserved.   " _
+            Dim verInfo As Diagnostics.FileVersionInfo
+            verInfo = Diagnostics.FileVersionInfo.GetVersionInfo(System.Reflection.Assembly.GetExecutingAssembly.Location)
+            MessageBox.Show("NonRccDel Ver." & verInfo.FileVersion & vbCrLf & vbCrLf & "Copyright (C) 2010 RalroLin All Rights Reserved.   " _
                             , ProgTitle)
         Catch ex As Exception
         End Try
